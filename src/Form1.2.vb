@@ -289,7 +289,7 @@ Partial Public Class Form1
         Dim objcheckbox As CheckBox
         objcheckbox = CType(sender, CheckBox)
         Try
-            ' Click is raised after Checked has toggled, so this is the new state.
+            ' AutoCheck is off, so Checked still holds the state the device last reported.
             If objcheckbox.Checked = True Then
                 SerialPort1.WriteLine("Disable " & objcheckbox.Tag.ToString)
 

@@ -350,8 +350,9 @@ Partial Public Class Form1
     Private Function GetLine() As String
         Dim line As String = ""
         Try
-            ' ReadExisting does not block. Partial lines stay in RxBuffer until their LF arrives.
-            RxBuffer &= SerialPort1.ReadExisting
+            ' Read only what is waiting: Mono's ReadExisting blocks on an empty port. Partial lines
+            ' stay in RxBuffer until their LF arrives.
+            If SerialPort1.BytesToRead > 0 Then RxBuffer &= SerialPort1.ReadExisting
             Dim index As Integer = InStr(RxBuffer, vbLf)
             If index >= 2 Then
                 ' Drops the LF and the character before it, so lines must end in CR LF. Example:
