@@ -360,6 +360,9 @@ Partial Public Class Form1
                 ' means no complete line yet, and callers treat it that way.
                 line = Mid(RxBuffer, 1, index - 2)
                 RxBuffer = Mid(RxBuffer, index + 1)
+            ElseIf index = 1 Then
+                ' A lone LF, as when the port opens between CR and LF, is dropped.
+                RxBuffer = Mid(RxBuffer, 2)
             End If
         Catch
             ToolStripStatusLabel1.Text = "Serial communications error encountered."

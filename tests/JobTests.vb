@@ -86,6 +86,12 @@ Public Class JobTests
                                 form.Label64.Text = "13.1V" AndAlso form.Label6.Text = "13.2V" AndAlso form.Label37.Text = "< 10V" AndAlso
                                 form.Label72.Text = "132W" AndAlso form.Label73.Text = "49W" AndAlso form.Label17.Text = "181W" AndAlso
                                 form.GroupBox5.Text = "T=47" AndAlso form.TrackBar1.Value = 47)
+            ' A line feed that arrives on its own, as when the port opens between CR and LF.
+            Using line As New FileStream(Path.Combine(Session.Folder, "device"), FileMode.Open, FileAccess.Write)
+                line.WriteByte(10)
+            End Using
+            Session.Type("Vaa=15.5V")
+            session.WaitFor(Function() form.Label40.Text = "15.5V")
         End Using
     End Sub
 
