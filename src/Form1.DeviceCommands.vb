@@ -65,14 +65,14 @@ Partial Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim strBuffer As String
-        Dim sngIndex As Integer
-        Dim sngEnd As Integer
+        Dim descriptionStart As Integer
+        Dim descriptionEnd As Integer
         Dim strDescription As String
-        Dim sngIndex2 As Integer
-        Dim sngLastAddress As Integer
+        Dim byteIndex As Integer
+        Dim lastAddress As Integer
         Dim bytes(&HFFFF) As Byte
         If OpenFileDialog1.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            sngLastAddress = 0
+            lastAddress = 0
             Try
                 Dim lines() As String = System.IO.File.ReadAllLines(OpenFileDialog1.FileName)
 
@@ -95,21 +95,21 @@ Partial Public Class Form1
                     'Data record
                     If Mid(line, 8, 2) = "00" Then
                         'Bytecount
-                        Dim bytesInHex As Byte = "&H" & Mid(line, 2, 2)
-                        sngLastAddress = "&H" & Mid(line, 4, 4)
-                        For sngIndex2 = 1 To bytesInHex
+                        Dim byteCount As Byte = "&H" & Mid(line, 2, 2)
+                        lastAddress = "&H" & Mid(line, 4, 4)
+                        For byteIndex = 1 To byteCount
                             ' Data starts at character 10, after ':', the count, the address and
-                            ' the type. The first pair, sngIndex2 = 1, is taken from position 10.
-                            bytes(sngLastAddress) = "&H" & Mid(line, sngIndex2 * 2 + 8, 2)
-                            sngLastAddress += 1
+                            ' the type. The first pair, byteIndex = 1, is taken from position 10.
+                            bytes(lastAddress) = "&H" & Mid(line, byteIndex * 2 + 8, 2)
+                            lastAddress += 1
                         Next
                     End If
                 Next
 
                 ' This leaves the address of the last byte written by the final data record, not
                 ' the highest address in the file.
-                sngLastAddress -= 1
-            Catch ex1 As InvalidCastException
+                lastAddress -= 1
+            Catch ex As InvalidCastException
                 MessageBox.Show("Invalid file format.", "File Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             Catch ex As Exception
@@ -121,17 +121,17 @@ Partial Public Class Form1
 
             ' Option Compare Text is set for this file, so the search is made binary to keep it
             ' case-sensitive. InStr is 1-based and returns 0 when nothing is found.
-            sngIndex = InStr(strBuffer, "Telvedor Engineering", vbBinaryCompare)
-            sngEnd = InStr(sngIndex + 1, strBuffer, Chr(0), vbBinaryCompare)
+            descriptionStart = InStr(strBuffer, "Telvedor Engineering", vbBinaryCompare)
+            descriptionEnd = InStr(descriptionStart + 1, strBuffer, Chr(0), vbBinaryCompare)
 
-            If (sngIndex = 0) Or (sngEnd = 0) Then
+            If (descriptionStart = 0) Or (descriptionEnd = 0) Then
                 MessageBox.Show("Wrong hex file for this device.", "File Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
             End If
             ' This skips the 20-character signature plus two more characters, so the description
             ' starts after them and runs up to the NUL.
-            sngIndex += 22
-            strDescription = Mid(strBuffer, sngIndex, (sngEnd - sngIndex))
+            descriptionStart += 22
+            strDescription = Mid(strBuffer, descriptionStart, (descriptionEnd - descriptionStart))
 
             If strDescription.StartsWith("900W Power Distribution Unit") = False Then
                 MessageBox.Show("This file contains the following description:" & vbCrLf & vbCrLf &
@@ -146,7 +146,7 @@ Partial Public Class Form1
                 ToolStripProgressBar1.Value = 0
                 ' One progress step covers each 128-byte block. For a last address of &H7FFF the
                 ' maximum is 255 + 1 = 256.
-                ToolStripProgressBar1.Maximum = (sngLastAddress >> 7) + 1
+                ToolStripProgressBar1.Maximum = (lastAddress >> 7) + 1
                 ToolStripProgressBar1.Visible = True
                 Try
                     Button2.Enabled = False
@@ -156,7 +156,7 @@ Partial Public Class Form1
                     ' Pending input is dropped before the reset so that the wait for "C" sees only
                     ' bytes sent after it.
                     SerialPort1.WriteLine("Reset")
-                    If XmodemSend(bytes, sngLastAddress) = True Then
+                    If XmodemSend(bytes, lastAddress) = True Then
                         ToolStripStatusLabel1.Text = "Firmware updated."
                     Else
                         ToolStripStatusLabel1.Text = "Firmware update unsuccessful - please try again."
@@ -177,10 +177,10 @@ Partial Public Class Form1
     End Sub
     Private Function XmodemSend(ByVal Data() As Byte, ByVal LastAddress As Integer) As Boolean
         Dim tsSent As DateTime
-        Dim sngIndex As Integer
+        Dim address As Integer
         Dim iCRC As Integer
         Dim iCount As Integer
-        Dim sngAttempts As Integer
+        Dim attempts As Integer
         Dim TxBuffer(132) As Byte
         tsSent = Now
 
@@ -195,29 +195,29 @@ Partial Public Class Form1
 
         Loop Until SerialPort1.BytesToRead > 0 AndAlso SerialPort1.ReadByte = 67
         ' Transfer starts at address 1024. Bytes below it are never sent.
-        sngIndex = 1024
+        address = 1024
         TxBuffer(0) = 1
         TxBuffer(1) = 0
 
         Do
             ' The bar starts at block 9, because addresses 0 to 1023 count as already done.
-            ToolStripProgressBar1.Value = (sngIndex >> 7) + 1
+            ToolStripProgressBar1.Value = (address >> 7) + 1
             iCRC = 0
             ' Each block carries 128 bytes of data. The file never filled some addresses, and
             ' those bytes go out as 0 because a new Byte array starts zeroed.
             For iCount = 3 To 130
-                TxBuffer(iCount) = Data(sngIndex)
-                sngIndex += 1
+                TxBuffer(iCount) = Data(address)
+                address += 1
                 'CRC Code
                 iCRC = iCRC Xor (CInt(TxBuffer(iCount)) << 8)
-                For sngIndex2 As Byte = 0 To 7
+                For bit As Byte = 0 To 7
                     If iCRC And &H8000 Then
                         iCRC = (iCRC << 1) Xor &H1021
                         iCRC = iCRC And &HFFFF
                     Else
                         iCRC = iCRC << 1
                     End If
-                Next sngIndex2
+                Next bit
             Next
             ' The block number starts at 0 and is raised before each send, so the first block is
             ' 1. After 255 it wraps to 0.
@@ -231,10 +231,10 @@ Partial Public Class Form1
             TxBuffer(&H83) = (iCRC >> 8) And &HFF
             TxBuffer(&H84) = iCRC And &HFF
 
-            sngAttempts = 0
+            attempts = 0
             Do
-                sngAttempts += 1
-                If sngAttempts > 10 Then
+                attempts += 1
+                If attempts > 10 Then
                     MessageBox.Show("Xmodem block retransmission limit exceeded." & vbCrLf & vbCrLf &
                                     "Firmware update aborted.", "Communications Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
@@ -254,14 +254,14 @@ Partial Public Class Form1
 
                 Loop Until SerialPort1.BytesToRead > 0
             Loop Until SerialPort1.ReadByte = 6
-        Loop Until sngIndex > LastAddress
+        Loop Until address > LastAddress
         ' EOT (4) is sent from the same buffer, so only its first byte goes out. It is retried at
         ' most twice.
         TxBuffer(0) = 4
-        sngAttempts = 0
+        attempts = 0
         Do
-            sngAttempts += 1
-            If sngAttempts > 2 Then
+            attempts += 1
+            If attempts > 2 Then
                 MessageBox.Show("Xmodem EOT retransmission limit exceeded." & vbCrLf & vbCrLf &
                                 "Firmware update aborted.", "Communications Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
