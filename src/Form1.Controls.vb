@@ -10,15 +10,11 @@ Partial Public Class Form1
     Friend WithEvents Label8 As System.Windows.Forms.Label
     Friend WithEvents Label7 As System.Windows.Forms.Label
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    ''' <summary>
-    ''' Visual Basic keywords ignore case, so this lowercase friend gives the same access as Friend
-    ''' on the other lines.
-    ''' </summary>
-    friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
     Friend WithEvents GroupBox10 As System.Windows.Forms.GroupBox
     Friend WithEvents GroupBox7 As System.Windows.Forms.GroupBox
-    friend WithEvents Label37 As System.Windows.Forms.Label
-    friend WithEvents Label38 As System.Windows.Forms.Label
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents Label38 As System.Windows.Forms.Label
     Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents GroupBox27 As System.Windows.Forms.GroupBox
