@@ -95,6 +95,9 @@ Public Class Session
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        ' A close taken inside a dialog's own message loop leaves Mono's Application.Run waiting for
+        ' ever, so the form is closed once no dialog is shown.
+        WaitFor(Function() Application.OpenForms.OfType(Of Form).All(Function(open) open Is Form OrElse Not open.Visible))
         Ui(Sub() Form.Close())
         UiThread.Join()
     End Sub
